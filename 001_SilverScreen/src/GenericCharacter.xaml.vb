@@ -47,6 +47,10 @@ Partial Public Class GenericCharacter
 	Private dctStrips As Dictionary(Of String, clsStrip)
 	Private rctControlSize As Rect
 
+	Public Sub New()
+		InitializeComponent()
+	End Sub
+
 	'Private Methods
 	Private Sub GenericCharacter_Loaded(sender As Object, e As System.Windows.RoutedEventArgs)
 		' Update measures elapsed time from here, so the first tick counts from when the control

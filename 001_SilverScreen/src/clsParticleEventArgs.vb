@@ -14,7 +14,7 @@ Public Class clsParticleEventArgs
     Private objRnd As Random = New Random
 #Region "Enums"
     Public Enum enMovementType
-        enStartingEnding
+        enLinear
         enVelocityDirection
     End Enum
 

@@ -53,6 +53,24 @@ Partial Public Class Page
 
 #Region "Initialization"
 
+    Public Sub New()
+
+        InitializeComponent()
+
+        intTotalCities = 6
+        intCityAltitude = 380
+        dblMissileTimeToLive = 1000
+        ptMissileLauncher = New Point(320, 470)
+        sngExplosionDiameter = 40
+        intHighScoreDisplayTime = 30
+        intSparksPerMeteor = 10
+        intMeteorScore = 100
+        intCityScore = 500
+        strExplode = "Explode"
+        strMissileLaunch = "MissileLaunch"
+
+    End Sub
+
     Private Sub Page_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
 
         Try

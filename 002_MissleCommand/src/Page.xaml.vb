@@ -332,6 +332,29 @@ Partial Public Class Page
 
 #End Region
 
+#Region "Mouse Handling"
+
+    ''' <summary>
+    ''' A left click while playing fires a missile from the launcher at the clicked point.
+    ''' </summary>
+    Private Sub Page_MouseLeftButtonDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+
+        Try
+
+            If objGameState = enGameState.enPlaying Then
+                ptTargetPoint = e.GetPosition(LayoutRoot)
+                objMissileEmitter.CreateParticle()
+                objSounds.PlaySound(strMissileLaunch)
+            End If
+
+        Catch ex As Exception
+            SilverScreen.CommonHelpers.HandleError(ex.ToString())
+        End Try
+
+    End Sub
+
+#End Region
+
 #Region "Game Loop"
 
     Private Sub objGameLoop_Update(ByVal sender As Object, ByVal elapsed As System.TimeSpan) Handles objGameLoop.Update

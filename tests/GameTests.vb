@@ -1,0 +1,243 @@
+Imports System.Reflection
+Imports System.Windows
+Imports System.Windows.Controls
+Imports MissleCommand
+Imports SilverScreen
+Imports Xunit
+
+''' <summary>
+''' MissleCommand started from its App as the host starts it, and played through the host's input.
+''' </summary>
+Public Class GameTests
+    Inherits HostTest
+
+    Public Sub New()
+        Host.StartApp(GetType(App))
+    End Sub
+
+#Region "Helpers"
+
+    Private Shared Function Root() As Canvas
+        Return CType(Host.Find("LayoutRoot"), Canvas)
+    End Function
+
+    Private Shared Function Text(ByVal strName As String) As String
+        Return CType(Host.Find(strName), TextBlock).Text
+    End Function
+
+    Private Shared Function IsShown(ByVal strName As String) As Boolean
+        Try
+            Host.Find(strName)
+            Return True
+        Catch ex As ArgumentException
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The fading message's text, shown or faded.
+    ''' </summary>
+    Private Shared Function Message() As String
+        Return CType(Root().Children.OfType(Of FadeMsgBox)().Single().FindName("txtTextBlock"), TextBlock).Text
+    End Function
+
+    Private Shared Function Meteors() As List(Of Meteor)
+        Return Root().Children.OfType(Of Meteor)().Where(Function(m) m.Visibility = Visibility.Visible).ToList()
+    End Function
+
+    Private Shared Function Cities() As List(Of City)
+        Return Root().Children.OfType(Of City)().ToList()
+    End Function
+
+    Private Shared Function Panel() As HighScores
+        Return Root().Children.OfType(Of HighScores)().Single()
+    End Function
+
+    Private Shared Function PageMember(ByVal strName As String) As Object
+        Dim objPage As Object = Application.Current.RootVisual
+        Dim objField As FieldInfo = GetType(Page).GetField(strName, BindingFlags.NonPublic Or BindingFlags.Instance)
+        If objField IsNot Nothing Then Return objField.GetValue(objPage)
+        Return GetType(Page).GetProperty(strName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objPage)
+    End Function
+
+    ''' <summary>
+    ''' Starts level 1 and leaves one meteor falling, so that what a test does to it is all that
+    ''' happens.
+    ''' </summary>
+    Private Shared Function StartWithOneMeteor() As clsParticle
+        Host.Click("cmdStartGame")
+        Host.RunFrames(200)
+        Dim objEmitter As clsParticleEmitter = CType(PageMember("objMeteorEmitter"), clsParticleEmitter)
+        objEmitter.MaximumNumberOfParticles = 1
+        Return CType(objEmitter.Partilces(1), clsParticle)
+    End Function
+
+    ''' <summary>
+    ''' Puts the meteor still on the city row at the centre of the city, where its next frame lands.
+    ''' </summary>
+    Private Shared Sub DropOn(ByVal objMeteor As clsParticle, ByVal objCity As City)
+        Dim ptCity As New Point(Canvas.GetLeft(objCity) + 30, 440)
+        objMeteor.StartingPoint = ptCity
+        objMeteor.EndingPoint = ptCity
+        Host.RunFrames(60)
+    End Sub
+
+#End Region
+
+#Region "Start"
+
+    <Fact>
+    Public Sub StartShowsNewGamePanel()
+        Assert.Equal("Start Game", CStr(CType(Host.Find("cmdStartGame"), Button).Content))
+        Assert.Equal("Instructions", CStr(CType(Host.Find("cmdInstructions"), Button).Content))
+
+        Assert.False(IsShown("txtUserPrompt"))
+        Assert.Empty(Cities())
+    End Sub
+
+    <Fact>
+    Public Sub InstructionsShowAndOkHidesThem()
+        Host.Click("cmdInstructions")
+        Assert.Equal("INSTRUCTIONS", Text("Heading"))
+        Assert.Contains("meteor", Text("txtUserPrompt"))
+        Host.Click("cmdOK")
+        Assert.False(IsShown("txtUserPrompt"))
+        Assert.True(IsShown("cmdStartGame"))
+    End Sub
+
+    <Fact>
+    Public Sub StartGameShowsLevelOneThenCitiesAndFallingMeteors()
+        Host.Click("cmdStartGame")
+        Assert.False(IsShown("cmdStartGame"))
+        Assert.Equal("LEVEL 1", Text("txtTextBlock"))
+        Host.RunFrames(200)
+        Assert.False(IsShown("txtTextBlock"))
+        Assert.Equal({20.0, 120, 220, 320, 420, 520}, Cities().Select(Function(c) Canvas.GetLeft(c)))
+        Assert.All(Cities(), Sub(c) Assert.Equal(380.0, Canvas.GetTop(c)))
+        Assert.Equal("SCORE 0", Text("txtScore"))
+        Dim objMeteor As Meteor = Meteors().First()
+        Dim dblTop As Double = Canvas.GetTop(objMeteor)
+        Host.RunFrames(200)
+        Assert.True(Canvas.GetTop(objMeteor) > dblTop)
+    End Sub
+
+#End Region
+
+#Region "Play"
+
+    <Fact>
+    Public Sub ClickFiresMissileThatDestroysMeteorInRange()
+        Dim objParticle As clsParticle = StartWithOneMeteor()
+        Dim objMeteor As Meteor = CType(objParticle.ParticleUserControl, Meteor)
+        Dim ptBefore As New Point(Canvas.GetLeft(objMeteor), Canvas.GetTop(objMeteor))
+        Dim objClock As Stopwatch = Stopwatch.StartNew()
+        Host.RunFrames(100)
+        Dim dblSeconds As Double = objClock.Elapsed.TotalSeconds
+        Dim ptNow As New Point(Canvas.GetLeft(objMeteor), Canvas.GetTop(objMeteor))
+        ' Aim where the meteor will be when the missile arrives, a second later.
+        Host.MouseDown("-", ptNow.X + (ptNow.X - ptBefore.X) / dblSeconds, ptNow.Y + (ptNow.Y - ptBefore.Y) / dblSeconds)
+        Host.RunFrames(30)
+        Dim objMissile As Missle = Root().Children.OfType(Of Missle)().Single()
+        Assert.True(Canvas.GetTop(objMissile) > 400)
+        Host.RunFrames(1100)
+        Assert.Equal("SCORE 100", Text("txtScore"))
+        Assert.Equal(Visibility.Collapsed, objMissile.Visibility)
+        Assert.True(Canvas.GetTop(objMeteor) < ptNow.Y)
+    End Sub
+
+    <Fact>
+    Public Sub MeteorOnCityRowNukesThatCityAndTheLastEndsTheGame()
+        Dim objMeteor As clsParticle = StartWithOneMeteor()
+        DropOn(objMeteor, Cities()(2))
+        Assert.Equal({False, False, True, False, False, False}, Cities().Select(Function(c) c.Dead))
+        Assert.Equal(Visibility.Visible, CType(Cities()(2).FindName("rectRubble"), UIElement).Visibility)
+        Assert.Equal(Visibility.Collapsed, CType(Cities()(2).FindName("rectCity"), UIElement).Visibility)
+        For Each objCity As City In Cities().Where(Function(c) Not c.Dead)
+            DropOn(objMeteor, objCity)
+        Next
+        Assert.Equal("GAME OVER", Message())
+        Assert.Empty(Meteors())
+        Assert.True(IsShown("Heading"))
+        Assert.Equal("HIGH SCORES", Text("Heading"))
+        Assert.False(IsShown("txtPlayerName"))
+    End Sub
+
+    <Fact>
+    Public Sub PauseFreezesTheGameAndResumes()
+        Host.Click("cmdStartGame")
+        Host.RunFrames(200)
+        Host.KeyDown("-", "P")
+        Assert.Equal("PAUSED", Text("txtTextBlock"))
+        Dim arrTops() As Double = Meteors().Select(Function(m) Canvas.GetTop(m)).ToArray()
+        Host.RunFrames(300)
+        Assert.Equal("PAUSED", Text("txtTextBlock"))
+        Assert.Equal(arrTops, Meteors().Select(Function(m) Canvas.GetTop(m)))
+        Host.KeyDown("-", "P")
+        Assert.False(IsShown("txtTextBlock"))
+        Host.RunFrames(100)
+        Assert.NotEqual(arrTops, Meteors().Select(Function(m) Canvas.GetTop(m)))
+    End Sub
+
+    <Fact>
+    Public Sub LevelGoesUpAfterItsMeteorsWithBonusForLiveCities()
+        Dim objMeteor As clsParticle = StartWithOneMeteor()
+        GetType(Page).GetField("intMeteorsGenerated", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Application.Current.RootVisual, 19)
+        ' The meteor that nukes a city comes back as the level's last.
+        DropOn(objMeteor, Cities()(0))
+        Assert.Equal("LEVEL 2", Message())
+        Host.RunFrames(100)
+        Assert.Equal("SCORE 2500", Text("txtScore"))
+        Assert.All(Cities(), Sub(c) Assert.False(c.Dead))
+    End Sub
+
+#End Region
+
+#Region "High scores"
+
+    <Fact>
+    Public Sub HighScoreNameGoesIntoListAndStore()
+        Panel().ShowHighScores("50000")
+        Assert.Equal("New high score! Enter your name:", Text("txtUserPrompt"))
+        Host.SetText("txtPlayerName", "Ace")
+        Host.KeyDown("txtPlayerName", "Enter")
+        Assert.Equal({"Ace", "50000"}, {Text("Name1"), Text("Score1")})
+        Assert.False(IsShown("txtPlayerName"))
+
+        Panel().ShowHighScores("9000")
+        Host.SetText("txtPlayerName", "Bee")
+        Host.Click("cmdOK")
+        Assert.Equal({"Bee", "9000"}, {Text("Name4"), Text("Score4")})
+
+        Host.StartApp(GetType(App))
+        Panel().ShowHighScores("0")
+        Assert.Equal({"Ace", "Neo", "Morpheus", "Bee", "Trinity"}, {Text("Name1"), Text("Name2"), Text("Name3"), Text("Name4"), Text("Name5")})
+    End Sub
+
+    <Fact>
+    Public Sub PlayStartsNewGame()
+        Host.Click("cmdStartGame")
+        Host.RunFrames(200)
+        GetType(Page).GetField("intScore", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Application.Current.RootVisual, 700)
+        Panel().ShowHighScores("700")
+        Host.Click("cmdPlay")
+        Assert.False(IsShown("cmdPlay"))
+        Assert.Equal("LEVEL 1", Text("txtTextBlock"))
+        Host.RunFrames(50)
+        Assert.Equal("SCORE 0", Text("txtScore"))
+    End Sub
+
+    <Fact>
+    Public Sub NewGamePanelReturnsAfterDisplayTime()
+        Host.Click("cmdStartGame")
+        Panel().HighScoreDisplayTime = 1
+        Panel().ShowHighScores("0")
+        Host.RunFrames(900)
+        Assert.True(IsShown("cmdPlay"))
+        Host.RunFrames(1200)
+        Assert.False(IsShown("cmdPlay"))
+        Assert.True(IsShown("cmdStartGame"))
+    End Sub
+
+#End Region
+
+End Class

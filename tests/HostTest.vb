@@ -9,7 +9,8 @@ Imports Xunit
 Public MustInherit Class HostTest
     Implements IDisposable
 
-    Private ReadOnly objOutput As New StringWriter
+    Protected ReadOnly objOutput As New StringWriter
+
     Private ReadOnly objConsole As TextWriter = Console.Out
 
     Protected Sub New()

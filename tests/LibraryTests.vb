@@ -74,6 +74,16 @@ Public Class LibraryTests
         Assert.Equal(intTicks, lstElapsed.Count)
     End Sub
 
+    <Fact>
+    Public Sub HandleErrorAlertsUnlessSuppressed()
+        CommonHelpers.objDebugMode = CommonHelpers.enDebugMode.enSuppressErrorMessages
+        CommonHelpers.HandleError("hidden")
+        CommonHelpers.objDebugMode = CommonHelpers.enDebugMode.enShowMessageBox
+        CommonHelpers.HandleError("shown")
+        Assert.Equal("ALERT: shown" & Environment.NewLine, objOutput.ToString())
+        objOutput.GetStringBuilder().Clear()
+    End Sub
+
 #End Region
 
 #Region "High scores and storage"

@@ -60,6 +60,10 @@ Public Class GameTests
         Return GetType(Page).GetProperty(strName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objPage)
     End Function
 
+    Private Shared Sub SetPageField(ByVal strName As String, ByVal objValue As Object)
+        GetType(Page).GetField(strName, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Application.Current.RootVisual, objValue)
+    End Sub
+
     ''' <summary>
     ''' Starts level 1 and leaves one meteor falling, so that what a test does to it is all that
     ''' happens.
@@ -152,10 +156,17 @@ Public Class GameTests
         Assert.Equal({False, False, True, False, False, False}, Cities().Select(Function(c) c.Dead))
         Assert.Equal(Visibility.Visible, CType(Cities()(2).FindName("rectRubble"), UIElement).Visibility)
         Assert.Equal(Visibility.Collapsed, CType(Cities()(2).FindName("rectCity"), UIElement).Visibility)
-        For Each objCity As City In Cities().Where(Function(c) Not c.Dead)
+        For Each objCity As City In Cities().Where(Function(c) Not c.Dead).Take(4)
             DropOn(objMeteor, objCity)
         Next
+        ' The last city falls while another meteor comes back as the level's last: the game still ends.
+        Dim objEmitter As clsParticleEmitter = CType(PageMember("objMeteorEmitter"), clsParticleEmitter)
+        objEmitter.MaximumNumberOfParticles = 2
+        Host.RunFrames(60)
+        SetPageField("intMeteorsGenerated", 19)
+        DropOn(CType(objEmitter.Partilces(2), clsParticle), Cities().Single(Function(c) Not c.Dead))
         Assert.Equal("GAME OVER", Message())
+
         Assert.Empty(Meteors())
         Assert.True(IsShown("Heading"))
         Assert.Equal("HIGH SCORES", Text("Heading"))
@@ -181,7 +192,7 @@ Public Class GameTests
     <Fact>
     Public Sub LevelGoesUpAfterItsMeteorsWithBonusForLiveCities()
         Dim objMeteor As clsParticle = StartWithOneMeteor()
-        GetType(Page).GetField("intMeteorsGenerated", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Application.Current.RootVisual, 19)
+        SetPageField("intMeteorsGenerated", 19)
         ' The meteor that nukes a city comes back as the level's last.
         DropOn(objMeteor, Cities()(0))
         Assert.Equal("LEVEL 2", Message())
@@ -217,7 +228,7 @@ Public Class GameTests
     Public Sub PlayStartsNewGame()
         Host.Click("cmdStartGame")
         Host.RunFrames(200)
-        GetType(Page).GetField("intScore", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Application.Current.RootVisual, 700)
+        SetPageField("intScore", 700)
         Panel().ShowHighScores("700")
         Host.Click("cmdPlay")
         Assert.False(IsShown("cmdPlay"))

@@ -513,8 +513,10 @@ Partial Public Class Page
             ' This counts every meteor spawned, including reincarnations, so the level ends once
             ' the quota has been launched, not once it has been destroyed. SetUpLevel resets the
             ' counter to 0 and switches to enLevelUp, which freezes all emitters until the level
-            ' message finishes.
-            If intMeteorsGenerated >= intMeteorsThisLevel Then
+            ' message finishes. Meteors that the game over kills come back within the same update,
+            ' and their count must not start a new level.
+            If intMeteorsGenerated >= intMeteorsThisLevel AndAlso objGameState = enGameState.enPlaying Then
+
                 SetUpLevel()
             End If
 

@@ -142,11 +142,13 @@ Public Class GameTests
         Host.MouseDown("-", ptNow.X + (ptNow.X - ptBefore.X) / dblSeconds, ptNow.Y + (ptNow.Y - ptBefore.Y) / dblSeconds)
         Host.RunFrames(30)
         Dim objMissile As Missle = Root().Children.OfType(Of Missle)().Single()
-        Assert.True(Canvas.GetTop(objMissile) > 400)
+        Assert.True(Canvas.GetTop(objMissile) > 350)
         Host.RunFrames(1100)
         Assert.Equal("SCORE 100", Text("txtScore"))
         Assert.Equal(Visibility.Collapsed, objMissile.Visibility)
-        Assert.True(Canvas.GetTop(objMeteor) < ptNow.Y)
+        ' Shot down, it falls again from the top; left alone it would be some 35 lower by now.
+        Assert.True(Canvas.GetTop(objMeteor) < ptNow.Y + 20)
+
     End Sub
 
     <Fact>

@@ -516,7 +516,6 @@ Partial Public Class Page
             ' message finishes. Meteors that the game over kills come back within the same update,
             ' and their count must not start a new level.
             If intMeteorsGenerated >= intMeteorsThisLevel AndAlso objGameState = enGameState.enPlaying Then
-
                 SetUpLevel()
             End If
 

@@ -56,7 +56,7 @@ Namespace System.IO.IsolatedStorage
         End Function
 
         Public Function OpenFile(ByVal path As String, ByVal mode As FileMode) As IsolatedStorageFileStream
-            Return New IsolatedStorageFileStream(FullPath(path), mode, FileAccess.ReadWrite)
+            Return OpenFile(path, mode, FileAccess.ReadWrite)
         End Function
 
         Public Function OpenFile(ByVal path As String, ByVal mode As FileMode, ByVal access As FileAccess) As IsolatedStorageFileStream

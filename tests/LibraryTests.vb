@@ -16,6 +16,7 @@ Public Class LibraryTests
     Private intAdded As Integer
     Private intDied As Integer
     Private intRevived As Integer
+    Private dblTimeToLive As Double = 50
 
     Public Sub New()
         Host.StartApp(GetType(Application))
@@ -132,6 +133,14 @@ Public Class LibraryTests
         Assert.True(LocalStorage.ReadFromSiteStorageFile("notes.txt", strRead, strErrMsg))
         Assert.Equal("level 3" & Environment.NewLine, strRead)
         Assert.False(LocalStorage.ReadFromAppStorageFile("notes.txt", strRead, strErrMsg))
+        Assert.True(LocalStorage.WriteToAppStorageFile("notes.txt", "level 4", strErrMsg))
+        Assert.True(LocalStorage.ReadFromAppStorageFile("notes.txt", strRead, strErrMsg))
+        Assert.Equal("level 4" & Environment.NewLine, strRead)
+        Assert.True(LocalStorage.ReadFromSiteStorageFile("notes.txt", strRead, strErrMsg))
+        Assert.Equal("level 3" & Environment.NewLine, strRead)
+        Assert.True(LocalStorage.IsIsolatedStorageTurnedOn())
+        LocalStorage.GetAppSettings()("sound") = False
+        Assert.False(LocalStorage.GetSiteSettings().ContainsKey("sound"))
 
         Dim lngFree As Long = LocalStorage.GetAppQuota()
         Assert.InRange(lngFree, 1L, 1024L * 1024 - 1)
@@ -150,7 +159,7 @@ Public Class LibraryTests
         e.MovementType = clsParticleEventArgs.enMovementType.enVelocityDirection
         e.StartingPoint = New Point(10, 20)
         e.Velocity = New Point(100, 0)
-        e.TimeToLive = 50
+        e.TimeToLive = dblTimeToLive
     End Sub
 
     Private Sub objEmitter_ParticleDied(ByRef sender As Object, ByRef e As clsParticleEventArgs) Handles objEmitter.ParticleDied
@@ -215,11 +224,59 @@ Public Class LibraryTests
     End Sub
 
     <Fact>
-    Public Sub VectorFromAngleFollowsScreenDirections()
+    Public Sub AutoEmitterKeepsToItsRateAndMaximumAndRevivesKilledOnesAtThatRate()
+        Dim objCanvas As Canvas = Show(New Canvas)
+        dblTimeToLive = 10000
+        objEmitter = New clsParticleEmitter(3, objCanvas, True, 20)
+        objEmitter.Update(TimeSpan.Zero)
+        Assert.Equal(0, intAdded)
+        For intStep As Integer = 1 To 4
+            Threading.Thread.Sleep(60)
+            objEmitter.Update(TimeSpan.Zero)
+            objEmitter.Update(TimeSpan.Zero)
+            Assert.Equal(Math.Min(intStep, 3), intAdded)
+        Next
+
+        objEmitter.KillAllParticles()
+        objEmitter.Update(TimeSpan.Zero)
+        Assert.Equal(1, intRevived)
+        Assert.Equal(2, objEmitter.Partilces.Cast(Of clsParticle)().Count(Function(p) p.Dead))
+
+        objEmitter.MaximumNumberOfParticles = 1
+        Assert.Equal(1, objEmitter.Partilces.Count)
+        Assert.Single(objCanvas.Children)
+    End Sub
+
+    <Fact>
+    Public Sub UnpauseShiftsLiveParticlesLivesByThePausedSeconds()
+        objEmitter = New clsParticleEmitter(1, Show(New Canvas), False, 0)
+        dblTimeToLive = 1000
+        objEmitter.CreateParticle()
+        objEmitter.Pause()
+        Threading.Thread.Sleep(1100)
+        objEmitter.Unpause()
+        objEmitter.Update(TimeSpan.FromMilliseconds(10))
+        Assert.Equal(0, intDied)
+    End Sub
+
+    <Fact>
+    Public Sub EventArgsVelocityFollowsSpeedDirectionAndSpread()
+        Dim objArgs As New clsParticleEventArgs With {.Speed = 10, .Direction = CSng(Math.PI / 2)}
+        Assert.Equal({0.0, 10}, {Math.Round(objArgs.Velocity.X, 5), Math.Round(objArgs.Velocity.Y, 5)})
+        objArgs.Spread = 30
+        Dim dblAngle As Double = Math.Atan2(objArgs.Velocity.Y, objArgs.Velocity.X) * 180 / Math.PI
+        Assert.InRange(dblAngle, 75, 105)
+        Assert.Equal(10, Math.Sqrt(objArgs.Velocity.X ^ 2 + objArgs.Velocity.Y ^ 2), 4)
+    End Sub
+
+    <Fact>
+    Public Sub MathHelpersTurnAnglesIntoScreenVectorsAndMeasure()
         Dim vtRight As Vector = MathHelpers.CreateVectorFromAngle(90, 10)
         Dim vtDown As Vector = MathHelpers.CreateVectorFromAngle(180, 10)
         Assert.Equal({10.0, 0}, {vtRight.X, Math.Round(vtRight.Y, 9)})
         Assert.Equal({0.0, 10}, {Math.Round(vtDown.X, 9), vtDown.Y})
+        Assert.Equal({12.5, 22}, {MathHelpers.Lerp(10, 20, 0.25), MathHelpers.Lerp(10, 20, 1.2)})
+        Assert.Equal(5.0F, MathHelpers.DistanceBetweenPoints(New Point(0, 0), New Point(3, 4)))
     End Sub
 
     <Fact>
@@ -310,6 +367,17 @@ Public Class LibraryTests
         Dim dblLeft As Double = Canvas.GetLeft(CType(objCharacter.FindName("ActiveImage"), UIElement))
         Assert.InRange(dblLeft, -192, -128)
         Assert.Equal(0.0, dblLeft Mod 64)
+        Threading.Thread.Sleep(200)
+        objCharacter.Update()
+        Assert.Equal(0.0, Canvas.GetLeft(CType(objCharacter.FindName("ActiveImage"), UIElement)))
+    End Sub
+
+    <Fact>
+    Public Sub StripCountsItsFramesAndTimesThemByTheRate()
+        Dim objStrip As New clsStrip("Walk", "walk.png", 64, 250, 64, 64, 24)
+        Assert.Equal({4L, 42}, {CLng(objStrip.FrameCount), objStrip.MillisecondsPerFrame})
+        objStrip.FrameRate = 0
+        Assert.Equal(0L, objStrip.MillisecondsPerFrame)
     End Sub
 
     <Fact>

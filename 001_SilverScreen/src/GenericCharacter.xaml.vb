@@ -114,9 +114,9 @@ Partial Public Class GenericCharacter
 				Dim ImageFile As New System.Windows.Media.Imaging.BitmapImage()
 				ImageFile.SetSource(ImageStream.Stream)
 				ActiveImage.Source = ImageFile
-				' Restart at frame 0 only when the old index lies past the new strip's frame
-				' count.
-				If intCurrentFrame > objActiveStrip.FrameCount Then intCurrentFrame = 0
+				' Restart at frame 0 only when the old index lies past the new strip's last
+				' frame.
+				If intCurrentFrame >= objActiveStrip.FrameCount Then intCurrentFrame = 0
 			Else
 				blnReturn = False
 				strErrMsg = "Strip name not found"
@@ -144,7 +144,7 @@ Partial Public Class GenericCharacter
 		sngFrames = CSng(tspTimeSpan.TotalMilliseconds / objActiveStrip.MillisecondsPerFrame)
 		intCurrentFrame += sngFrames
 
-		If intCurrentFrame > objActiveStrip.FrameCount Then intCurrentFrame = 0
+		If intCurrentFrame >= objActiveStrip.FrameCount Then intCurrentFrame = 0
 
 		' Slide the strip left by whole frames, so frame 3 with FrameWidth 64 sits at -192.
 		Canvas.SetLeft(ActiveImage, 0 - (intCurrentFrame * objActiveStrip.FrameWidth))

@@ -55,6 +55,8 @@ Namespace System.Windows.Input
 
     Public Enum Key
         Enter = 3
+        Left = 14
+        Right = 16
         P = 45
     End Enum
 

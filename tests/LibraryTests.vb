@@ -331,6 +331,11 @@ Public Class LibraryTests
 
         objParallax.MoveLeft(10, TimeSpan.FromSeconds(130))
         Assert.Equal(-625.0, Canvas.GetLeft(arrLayers(0)))
+        objParallax.MoveRight(10, TimeSpan.FromSeconds(200))
+        Dim dblScene As Double = Canvas.GetLeft(arrLayers(4))
+        objParallax.MoveRight(10, TimeSpan.FromSeconds(1))
+        Assert.True(objParallax.ReachedRight)
+        Assert.Equal(dblScene, Canvas.GetLeft(arrLayers(4)))
     End Sub
 
 #End Region

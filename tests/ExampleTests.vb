@@ -33,9 +33,10 @@ Public Class ExampleTests
         Host.MouseMove("MouseControl", 70, 40)
         Host.MouseUp("MouseControl", 70, 40)
         Assert.Equal(-80.0, CType(objVr.FindName("TranslateImage"), TranslateTransform).X)
+        Dim objBox As UIElement = Host.Find("ucDragBox")
         Host.MouseDown("ucDragBox", 530, 30)
         Host.MouseMove("ucDragBox", 500, 100)
-        Assert.Equal({490.0, 90}, {Canvas.GetLeft(Host.Find("ucDragBox")), Canvas.GetTop(Host.Find("ucDragBox"))})
+        Assert.Equal({490.0, 90}, {Canvas.GetLeft(objBox), Canvas.GetTop(objBox)})
     End Sub
 
 End Class

@@ -367,14 +367,15 @@ Public Class LibraryTests
         Assert.False(objCharacter.SetActiveStrip("run", strErrMsg))
         Assert.Equal("Strip name not found", strErrMsg)
 
+        Dim objImage As UIElement = CType(objCharacter.FindName("ActiveImage"), UIElement)
         Threading.Thread.Sleep(220)
         objCharacter.Update()
-        Dim dblLeft As Double = Canvas.GetLeft(CType(objCharacter.FindName("ActiveImage"), UIElement))
+        Dim dblLeft As Double = Canvas.GetLeft(objImage)
         Assert.InRange(dblLeft, -192, -128)
         Assert.Equal(0.0, dblLeft Mod 64)
         Threading.Thread.Sleep(200)
         objCharacter.Update()
-        Assert.Equal(0.0, Canvas.GetLeft(CType(objCharacter.FindName("ActiveImage"), UIElement)))
+        Assert.Equal(0.0, Canvas.GetLeft(objImage))
     End Sub
 
     <Fact>

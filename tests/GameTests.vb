@@ -92,8 +92,13 @@ Public Class GameTests
 
     <Fact>
     Public Sub StartShowsNewGamePanel()
-        Assert.Equal("Start Game", CStr(CType(Host.Find("cmdStartGame"), Button).Content))
-        Assert.Equal("Instructions", CStr(CType(Host.Find("cmdInstructions"), Button).Content))
+        Dim objStart As Button = CType(Host.Find("cmdStartGame"), Button)
+        Dim objInstructions As Button = CType(Host.Find("cmdInstructions"), Button)
+        Assert.Equal("Start Game", CStr(objStart.Content))
+        Assert.Equal("Instructions", CStr(objInstructions.Content))
+        ' Start Game above Instructions, apart, and both inside the 240x120 panel.
+        Assert.True(Canvas.GetTop(objStart) + objStart.Height <= Canvas.GetTop(objInstructions))
+        Assert.All({objStart, objInstructions}, Sub(b) Assert.True(Canvas.GetLeft(b) + b.Width <= 240 AndAlso Canvas.GetTop(b) + b.Height <= 120))
 
         Assert.False(IsShown("txtUserPrompt"))
         Assert.Empty(Cities())

@@ -124,6 +124,17 @@ Public Class LibraryTests
     End Sub
 
     <Fact>
+    Public Sub RemovedHighScoreIsGoneAndTheRestKeepTheirOrder()
+        Dim objScores As New clsHighScores
+        Dim objRemoved As New clsHighScoreItem("B", "80")
+        objScores.AddHighScore(New clsHighScoreItem("A", "50"))
+        objScores.AddHighScore(objRemoved)
+        objScores.AddHighScore(New clsHighScoreItem("C", "90"))
+        objScores.RemoveHighScore(objRemoved)
+        Assert.Equal({"A 50", "C 90"}, objScores.HighScoreList.Select(Function(i) i.ToString()))
+    End Sub
+
+    <Fact>
     Public Sub StorageFilesWriteReadAndGrowTheQuota()
         Dim strRead As String = ""
         Dim strErrMsg As String = ""

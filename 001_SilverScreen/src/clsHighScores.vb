@@ -74,7 +74,7 @@ Public Class clsHighScores
         Return blnValue
     End Function
     Public Sub RemoveHighScore(ByRef objHighScoreItem As clsHighScoreItem)
-
+        objHighScoreList.Remove(objHighScoreItem)
     End Sub
 
     ''' <summary>

@@ -102,6 +102,10 @@ Public Class GameTests
 
         Assert.False(IsShown("txtUserPrompt"))
         Assert.Empty(Cities())
+        ' Missiles' canvas on the launcher, meteors' at the top left.
+        Dim objMissiles As Canvas = CType(PageMember("objMissileEmitter"), clsParticleEmitter).EmitterCanvas
+        Dim objMeteors As Canvas = CType(PageMember("objMeteorEmitter"), clsParticleEmitter).EmitterCanvas
+        Assert.Equal({320.0, 470, 0, 0}, {Canvas.GetLeft(objMissiles), Canvas.GetTop(objMissiles), Canvas.GetLeft(objMeteors), Canvas.GetTop(objMeteors)})
     End Sub
 
     <Fact>
@@ -143,14 +147,18 @@ Public Class GameTests
         Host.RunFrames(100)
         Dim dblSeconds As Double = objClock.Elapsed.TotalSeconds
         Dim ptNow As New Point(Canvas.GetLeft(objMeteor), Canvas.GetTop(objMeteor))
-        ' Aim where the meteor will be when the missile arrives, a second later.
-        Host.MouseDown("-", ptNow.X + (ptNow.X - ptBefore.X) / dblSeconds, ptNow.Y + (ptNow.Y - ptBefore.Y) / dblSeconds)
+        ' Aim where the meteor will be when the missile arrives, a second later; a second missile
+        ' on the same path finds it already dead and scores nothing.
+        Dim ptAim As New Point(ptNow.X + (ptNow.X - ptBefore.X) / dblSeconds, ptNow.Y + (ptNow.Y - ptBefore.Y) / dblSeconds)
+        Host.MouseDown("-", ptAim.X, ptAim.Y)
+        Host.MouseDown("-", ptAim.X, ptAim.Y)
         Host.RunFrames(30)
-        Dim objMissile As Missle = Root().Children.OfType(Of Missle)().Single()
-        Assert.True(Canvas.GetTop(objMissile) > 350)
+        Dim arrMissiles() As Missle = Root().Children.OfType(Of Missle)().ToArray()
+        Assert.Equal(2, arrMissiles.Length)
+        Assert.True(Canvas.GetTop(arrMissiles(0)) > 350)
         Host.RunFrames(1100)
         Assert.Equal("SCORE 100", Text("txtScore"))
-        Assert.Equal(Visibility.Collapsed, objMissile.Visibility)
+        Assert.All(arrMissiles, Sub(m) Assert.Equal(Visibility.Collapsed, m.Visibility))
         ' Shot down, it falls again from the top; left alone it would be some 35 lower by now.
         Assert.True(Canvas.GetTop(objMeteor) < ptNow.Y + 20)
 

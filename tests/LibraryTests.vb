@@ -121,6 +121,12 @@ Public Class LibraryTests
         Assert.Equal({"C 60", "B 80"}, objScores.HighScoreList.Select(Function(i) i.ToString()))
         Assert.True(objScores.IsHighScore(60))
         Assert.False(objScores.IsHighScore(59))
+        ' Many equal scores sort without an error.
+        Dim objTies As New clsHighScores
+        For intItem As Integer = 1 To 17
+            objTies.AddHighScore(New clsHighScoreItem("T" & intItem, "70"))
+        Next
+        Assert.Equal(17, objTies.HighScoreList.Count)
     End Sub
 
     <Fact>
@@ -215,6 +221,12 @@ Public Class LibraryTests
         objEmitter.ClearAllParticles()
         Assert.Empty(objCanvas.Children)
         Assert.Equal(0, objEmitter.Partilces.Count)
+
+        ' A particle that no handler gave a control clears too.
+        Dim objBare As New clsParticleEmitter(1, objCanvas, False, 0)
+        objBare.CreateParticle()
+        objBare.ClearAllParticles()
+        Assert.Equal(0, objBare.Partilces.Count)
     End Sub
 
     <Fact>
@@ -387,12 +399,20 @@ Public Class LibraryTests
         Threading.Thread.Sleep(200)
         objCharacter.Update()
         Assert.Equal(0.0, Canvas.GetLeft(objImage))
+        ' Calls a fifth of a frame apart add up to whole frames.
+        Dim lstLefts As New List(Of Double)
+        For intCall As Integer = 1 To 15
+            Threading.Thread.Sleep(20)
+            objCharacter.Update()
+            lstLefts.Add(Canvas.GetLeft(objImage))
+        Next
+        Assert.Contains(lstLefts, Function(dblFrameLeft) dblFrameLeft < 0)
     End Sub
 
     <Fact>
     Public Sub StripCountsItsFramesAndTimesThemByTheRate()
         Dim objStrip As New clsStrip("Walk", "walk.png", 64, 250, 64, 64, 24)
-        Assert.Equal({4L, 42}, {CLng(objStrip.FrameCount), objStrip.MillisecondsPerFrame})
+        Assert.Equal({3L, 42}, {CLng(objStrip.FrameCount), objStrip.MillisecondsPerFrame})
         objStrip.FrameRate = 0
         Assert.Equal(0L, objStrip.MillisecondsPerFrame)
     End Sub

@@ -136,12 +136,12 @@ Partial Public Class GenericCharacter
 		Dim datAfterNow As Date = Now
 		Dim tspTimeSpan As TimeSpan = datAfterNow - lastTick
 		Dim sngFrames As Single = 0
-		' Reset the tick before computing, so each call counts only the time since the previous
-		' call.
-		lastTick = datAfterNow
 
-		'Calculate the Number of Frames that need to be moved, base on time since last tick
-		sngFrames = CSng(tspTimeSpan.TotalMilliseconds / objActiveStrip.MillisecondsPerFrame)
+		'Calculate the Number of whole Frames that need to be moved, base on time since last tick
+		sngFrames = CSng(Math.Floor(tspTimeSpan.TotalMilliseconds / objActiveStrip.MillisecondsPerFrame))
+		' Move the tick on by those frames alone, so the part of a frame left over counts in the
+		' next call.
+		lastTick = lastTick.AddMilliseconds(sngFrames * objActiveStrip.MillisecondsPerFrame)
 		intCurrentFrame += sngFrames
 
 		If intCurrentFrame >= objActiveStrip.FrameCount Then intCurrentFrame = 0

@@ -127,6 +127,7 @@ Public Module LocalStorage
             blnResult = False
             strErrMsg = ex.ToString
         Finally
+            If Not IsNothing(objStream) Then objStream.Dispose()
             objStream = Nothing
         End Try
 

@@ -56,8 +56,7 @@ Public Class clsHighScoreItem
     '---used to sort the high score items---
     Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
         ' Orders by ascending score, so a sorted list puts the lowest first. Equal scores return
-        ' -1 in both directions and never 0, so their order after sorting is not fixed. A Nothing
-        ' or non-clsHighScoreItem argument returns 0.
+        ' 0. A Nothing or non-clsHighScoreItem argument returns 0.
         Dim intValue As Short = 0
         Dim objHighScoreItem As clsHighScoreItem = Nothing
 
@@ -66,7 +65,7 @@ Public Class clsHighScoreItem
             objHighScoreItem = CType(obj, clsHighScoreItem)
             If Val(objHighScoreItem.strScore) < Val(strScore) Then
                 intValue = 1
-            Else
+            ElseIf Val(objHighScoreItem.strScore) > Val(strScore) Then
                 intValue = -1
             End If
         Catch ex As Exception

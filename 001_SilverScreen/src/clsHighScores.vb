@@ -88,14 +88,15 @@ Public Class clsHighScores
     ''' </summary>
     Public Shared Sub SaveHighScoresToIsolatedStorage(ByRef objHighScores As clsHighScores)
         Using ISF As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForSite
-            Dim objStreamWriter As IsolatedStorageFileStream = ISF.CreateFile(strIsolatedStorageFileName)
-            '---create serializer for this type
-            Dim objSerializer As _
-               New System.Runtime.Serialization.DataContractSerializer(GetType(clsHighScores))
-            '---serializes the object
-            objSerializer.WriteObject(objStreamWriter, objHighScores)
-            '---closes the file stream
-            objStreamWriter.Close()
+            Using objStreamWriter As IsolatedStorageFileStream = ISF.CreateFile(strIsolatedStorageFileName)
+                '---create serializer for this type
+                Dim objSerializer As _
+                   New System.Runtime.Serialization.DataContractSerializer(GetType(clsHighScores))
+                '---serializes the object
+                objSerializer.WriteObject(objStreamWriter, objHighScores)
+                '---closes the file stream
+                objStreamWriter.Close()
+            End Using
         End Using
     End Sub
 
@@ -107,16 +108,17 @@ Public Class clsHighScores
         Try
             Using ISF As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForSite
                 If ISF.FileExists(strIsolatedStorageFileName) Then
-                    Dim objStreamReader As IsolatedStorageFileStream = _
-                         ISF.OpenFile(strIsolatedStorageFileName, _
-                         FileMode.Open, _
-                         FileAccess.Read)
-                    '---create serializer for this type
-                    Dim objSerializer = New System.Runtime.Serialization.DataContractSerializer(GetType(clsHighScores))
-                    '---deserializes the object
-                    objHighScores = CType(objSerializer.ReadObject(objStreamReader), clsHighScores)
-                    '---closes the file stream
-                    objStreamReader.Close()
+                    Using objStreamReader As IsolatedStorageFileStream = _
+                             ISF.OpenFile(strIsolatedStorageFileName, _
+                             FileMode.Open, _
+                             FileAccess.Read)
+                        '---create serializer for this type
+                        Dim objSerializer = New System.Runtime.Serialization.DataContractSerializer(GetType(clsHighScores))
+                        '---deserializes the object
+                        objHighScores = CType(objSerializer.ReadObject(objStreamReader), clsHighScores)
+                        '---closes the file stream
+                        objStreamReader.Close()
+                    End Using
                 Else
                     '---just create the object----
                     objHighScores = New clsHighScores

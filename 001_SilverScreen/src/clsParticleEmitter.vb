@@ -166,8 +166,11 @@ Public Class clsParticleEmitter
                 For intCount = 1 To colParticles.Count - intMaxParticles
                     objPart = colParticles.Item(1)
                     objUC = objPart.ParticleUserControl
-                    objCanvas = objUC.Parent
-                    objCanvas.Children.Remove(objUC)
+                    If Not IsNothing(objUC) Then
+                        objCanvas = objUC.Parent
+                        objCanvas.Children.Remove(objUC)
+                    End If
+                    If colDeadParticles.Contains(objPart.ID.ToString) Then colDeadParticles.Remove(objPart.ID.ToString)
                     colParticles.Remove(1)
                 Next
 
@@ -380,12 +383,15 @@ Public Class clsParticleEmitter
         Dim objUC As UserControl = Nothing
         objCanvas = Nothing
         ' Always removes item 1 as many times as there were particles at the start, so the
-        ' collection ends empty. Every control must sit on a Canvas.
+        ' collection ends empty. Every control must sit on a Canvas; a particle without one has
+        ' nothing to take off.
         For intCount = 1 To colParticles.Count
             objPart = colParticles.Item(1)
             objUC = objPart.ParticleUserControl
-            objCanvas = objUC.Parent
-            objCanvas.Children.Remove(objUC)
+            If Not IsNothing(objUC) Then
+                objCanvas = objUC.Parent
+                objCanvas.Children.Remove(objUC)
+            End If
             colParticles.Remove(1)
         Next
         ' The dead list is cleared too, so no removed particle can be revived.

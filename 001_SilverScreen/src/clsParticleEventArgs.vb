@@ -8,10 +8,10 @@ Public Class clsParticleEventArgs
     Inherits EventArgs
 
     ''' <summary>
-    ''' Each instance has its own Random with a time-based seed. Instances created within the same
-    ''' clock tick share a seed and so draw the same spread offsets.
+    ''' Every instance draws from the library's one shared Random, so instances created within the
+    ''' same clock tick still draw different spread offsets.
     ''' </summary>
-    Private objRnd As Random = New Random
+    Private objRnd As Random = MathHelpers.GetRandomNumber
 #Region "Enums"
     Public Enum enMovementType
         enLinear

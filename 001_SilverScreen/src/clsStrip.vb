@@ -138,10 +138,9 @@ Public Class clsStrip
     End Sub
 
     Public Sub New(ByVal vstrName As String, ByVal vstrFile As String, ByVal vintStripHeight As Integer, ByVal vintStripWidth As Integer, ByVal vintFrameHeight As Integer, ByVal vintFrameWidth As Integer, ByVal vintFrameRate As Integer)
-        ' FrameCount is the strip width divided by the frame width, rounded by CInt. For example,
-        ' 256 / 64 gives 4, and 250 / 64 = 3.9 also gives 4. A zero frame width gives Infinity or
-        ' NaN, which CInt rejects with an OverflowException.
-        Me.New(vstrName, CInt(vintStripWidth / vintFrameWidth), vstrFile, vintStripHeight, vintStripWidth, vintFrameHeight, vintFrameWidth, vintFrameRate)
+        ' FrameCount is the number of whole frames across the strip. For example, 256 / 64 gives
+        ' 4, and 250 / 64 = 3.9 gives 3. A zero frame width throws a DivideByZeroException.
+        Me.New(vstrName, vintStripWidth \ vintFrameWidth, vstrFile, vintStripHeight, vintStripWidth, vintFrameHeight, vintFrameWidth, vintFrameRate)
     End Sub
 
 End Class

@@ -91,8 +91,8 @@ Partial Public Class Page
             LayoutRoot.Children.Add(objMeteorEmitter.EmitterCanvas)
 
             objMissileEmitter = New SilverScreen.clsParticleEmitter(5, LayoutRoot, False, 0)
-            Canvas.SetLeft(objMeteorEmitter.EmitterCanvas, ptMissileLauncher.X)
-            Canvas.SetTop(objMeteorEmitter.EmitterCanvas, ptMissileLauncher.Y)
+            Canvas.SetLeft(objMissileEmitter.EmitterCanvas, ptMissileLauncher.X)
+            Canvas.SetTop(objMissileEmitter.EmitterCanvas, ptMissileLauncher.Y)
             LayoutRoot.Children.Add(objMissileEmitter.EmitterCanvas)
 
             objSparkEmitter = New SilverScreen.clsParticleEmitter(intSparksPerMeteor, LayoutRoot, True, 20)
@@ -601,9 +601,9 @@ Partial Public Class Page
 
                 sngDiameterToPoint = SilverScreen.MathHelpers.DistanceBetweenPoints(objCurMeteor.CurrentPosition, objCurParticle.CurrentPosition)
 
-                ' Every meteor within range is destroyed and scored in the same pass, so one
-                ' missile can score several meteors.
-                If sngDiameterToPoint <= sngExplosionDiameter Then
+                ' Every live meteor within range is destroyed and scored in the same pass, so one
+                ' missile can score several meteors, and none twice.
+                If sngDiameterToPoint <= sngExplosionDiameter AndAlso Not objCurMeteor.Dead Then
 
                     ' close enough so destroy meteor
                     objCurMeteor.Dead = True

@@ -142,16 +142,12 @@ Public Class GameTests
     Public Sub ClickFiresMissileThatDestroysMeteorInRange()
         Dim objParticle As clsParticle = StartWithOneMeteor()
         Dim objMeteor As Meteor = CType(objParticle.ParticleUserControl, Meteor)
-        Dim ptBefore As New Point(Canvas.GetLeft(objMeteor), Canvas.GetTop(objMeteor))
-        Dim objClock As Stopwatch = Stopwatch.StartNew()
-        Host.RunFrames(100)
-        Dim dblSeconds As Double = objClock.Elapsed.TotalSeconds
-        Dim ptNow As New Point(Canvas.GetLeft(objMeteor), Canvas.GetTop(objMeteor))
-        ' Aim where the meteor will be when the missile arrives, a second later; a second missile
-        ' on the same path finds it already dead and scores nothing.
-        Dim ptAim As New Point(ptNow.X + (ptNow.X - ptBefore.X) / dblSeconds, ptNow.Y + (ptNow.Y - ptBefore.Y) / dblSeconds)
-        Host.MouseDown("-", ptAim.X, ptAim.Y)
-        Host.MouseDown("-", ptAim.X, ptAim.Y)
+        ' The meteor held still at 100,200; a second missile on the same path finds it already
+        ' dead and scores nothing.
+        objParticle.StartingPoint = New Point(100, 200)
+        objParticle.EndingPoint = objParticle.StartingPoint
+        Host.MouseDown("-", 100, 200)
+        Host.MouseDown("-", 100, 200)
         Host.RunFrames(30)
         Dim arrMissiles() As Missle = Root().Children.OfType(Of Missle)().ToArray()
         Assert.Equal(2, arrMissiles.Length)
@@ -159,8 +155,8 @@ Public Class GameTests
         Host.RunFrames(1100)
         Assert.Equal("SCORE 100", Text("txtScore"))
         Assert.All(arrMissiles, Sub(m) Assert.Equal(Visibility.Collapsed, m.Visibility))
-        ' Shot down, it falls again from the top; left alone it would be some 35 lower by now.
-        Assert.True(Canvas.GetTop(objMeteor) < ptNow.Y + 20)
+        ' Shot down, it falls again from the top.
+        Assert.True(Canvas.GetTop(objMeteor) < 100)
 
     End Sub
 

@@ -37,8 +37,12 @@ Public Class VrCntrl
 		Me.ActiveImage.Width = FrameWidth * NumColumns
 		Me.ActiveImage.Height = FrameHeight * NumRows
 		' The control width, the hit rectangle width and the step are all set to one frame width.
-		Me.FrameStep.X = InlineAssignHelper(Me.Width, InlineAssignHelper(Me.MouseControl.Width, FrameWidth))
-		Me.FrameStep.Y = InlineAssignHelper(Me.Height, InlineAssignHelper(Me.MouseControl.Height, FrameHeight))
+		Me.MouseControl.Width = FrameWidth
+		Me.Width = FrameWidth
+		Me.FrameStep.X = FrameWidth
+		Me.MouseControl.Height = FrameHeight
+		Me.Height = FrameHeight
+		Me.FrameStep.Y = FrameHeight
 
 		Me.Columns = NumColumns
 		Me.Rows = NumRows
@@ -70,7 +74,8 @@ Public Class VrCntrl
 		Me.MouseSensitivity.Y = DampenMouseMovement
 		' Both counters start at zero so the first step needs a full MouseSensitivity count of
 		' moves.
-		Me.MouseCounter.X = InlineAssignHelper(Me.MouseCounter.Y, 0)
+		Me.MouseCounter.Y = 0
+		Me.MouseCounter.X = 0
 
 		AddHandler MouseControl.MouseMove, AddressOf MouseControl_MouseMove
 		AddHandler MouseControl.MouseLeftButtonDown, AddressOf MouseControl_MouseLeftButtonDown
@@ -179,13 +184,5 @@ Public Class VrCntrl
 		End If
 
 	End Sub
-
-	''' <summary>
-	''' Assigns and returns the value, so one expression can set several targets.
-	''' </summary>
-	Private Shared Function InlineAssignHelper(Of T)(ByRef target As T, ByVal value As T) As T
-		target = value
-		Return value
-	End Function
 
 End Class

@@ -55,7 +55,8 @@ Public Class clsDragAndDrop
 
         '---release the mouse capture and restore the cursor---
         el.ReleaseMouseCapture()
-        MousePosition.X = MousePosition.Y = 0
+        MousePosition.X = 0
+        MousePosition.Y = 0
         el.Cursor = Nothing
     End Sub
 

@@ -100,7 +100,6 @@ Public Class clsHorizontalParallaxBackground
     End Sub
 
     Private Sub SetUpBackgroundLayers(ByRef objRightLayer As Canvas, ByRef objLeftLayer As Canvas, ByVal intLayer As Integer)
-        Dim strFileContents As String = ""
         Dim clrBGRight As SolidColorBrush = Nothing
         Dim clrBGLeft As SolidColorBrush = Nothing
         clrBGRight = New SolidColorBrush(Color.FromArgb(22, 55, 55, 55))
@@ -116,9 +115,7 @@ Public Class clsHorizontalParallaxBackground
     End Sub
 
     Private Sub SetUpSceneLayer(ByRef objSceneLayer As Canvas, ByVal intLayer As Integer)
-        Dim strFileContents As String = ""
         Dim clrBGRight As SolidColorBrush = Nothing
-        Dim clrBGLeft As SolidColorBrush = Nothing
         clrBGRight = New SolidColorBrush(Color.FromArgb(22, 55, 55, 55))
 
         RaiseEvent AddParallexBackgroundLayer(Me, New clsAddParallexBackgroundLayerEventArgs(CShort(intLayer)))
@@ -126,19 +123,16 @@ Public Class clsHorizontalParallaxBackground
     End Sub
 
     Private Sub SetUpBackgroundLayer(ByVal strSide As String, ByVal intLayer As Short, ByRef objBackGroundLayer As Canvas, ByVal clrBG As SolidColorBrush)
-        Dim i As Integer = 0
         Dim sngLocation As Single = 0
         Dim objScale As ScaleTransform = Nothing
         Dim intLeft As Integer = 0
         Dim sngLayerHeight As Single = 0
-        Dim sngLayerWidth As Single = 0
         Dim sngTop As Single = 0
         Dim intObjects As Short = 0
         Dim objParArgs As clsAddParallexBackgroundObjectEventArgs = Nothing
         Try
             ' Rendered height after the 1/intLayer scale, e.g. 400 on layer 2 gives 200.
             sngLayerHeight = CSng(intLayerHeight * (1 / intLayer))
-            sngLayerWidth = CSng(intLayerWidth * (1 / intLayer))
             objBackGroundLayer = New Canvas
             objBackGroundLayer.Name = "BGLayer" & strSide & intLayer.ToString
             objBackGroundLayer.Background = clrBG

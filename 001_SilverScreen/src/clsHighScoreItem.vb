@@ -60,7 +60,6 @@ Public Class clsHighScoreItem
         Dim intValue As Short = 0
         Dim objHighScoreItem As clsHighScoreItem = Nothing
 
-        intValue = 0
         Try
             objHighScoreItem = CType(obj, clsHighScoreItem)
             If Val(objHighScoreItem.strScore) < Val(strScore) Then

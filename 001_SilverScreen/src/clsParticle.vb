@@ -204,8 +204,6 @@ Public Class clsParticle
         Dim dblAge As Double = 0
 #End Region
 
-        dblPercentLife = 0
-        dblAge = 0
         dblAge = Age
         Select Case mtMovementType
             Case clsParticleEventArgs.enMovementType.enVelocityDirection

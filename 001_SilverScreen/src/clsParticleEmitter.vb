@@ -346,7 +346,6 @@ Public Class clsParticleEmitter
     Private Sub objCurrentUpdatingParticle_ParticleDied(ByRef sender As Object, ByVal ID As Integer) Handles objCurrentUpdatingParticle.ParticleDied
         Dim objParticle As clsParticle
         Dim objArgs As clsParticleEventArgs = Nothing
-        objParticle = Nothing
         objParticle = sender
         objArgs = New clsParticleEventArgs(objParticle)
         If Me.colDeadParticles.Contains(objParticle.ID.ToString) = False Then

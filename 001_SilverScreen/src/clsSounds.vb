@@ -52,7 +52,6 @@ Public Class clsSounds
         Dim objMediaElement As MediaElement = Nothing
 
 
-        blnPlayed = False
         '---get sound---
         dctSoundBank = dctSoundBanks.Item(strSoundBankName.Trim.ToLower)
         For Each KVP In dctSoundBank

@@ -488,9 +488,6 @@ Partial Public Class Page
 
         Try
 
-            dblStartX = 0
-            dblStartY = 0
-
             ' pick a random first x point
             dblStartX = SilverScreen.MathHelpers.GetRandomNumber.NextDouble * LayoutRoot.Width
             dblStartY = 0
@@ -719,11 +716,6 @@ Partial Public Class Page
         Dim blnNewHtEntry As Boolean = False
 
         Try
-            dblStartX = 0
-            dblStartY = 0
-            objCurMeteor = Nothing
-            intNumberOfMeteors = 0
-            blnNewHtEntry = False
 
             ' We now have an issue with managing a lot of particles
             ' so for our game lets just have sparks randomly change from

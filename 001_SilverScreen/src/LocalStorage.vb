@@ -23,15 +23,11 @@ Public Module LocalStorage
     End Function
 
     Public Function GetAppStore() As IsolatedStorageFile
-        Dim objStore As IsolatedStorageFile = Nothing
-        objStore = IsolatedStorageFile.GetUserStoreForApplication
-        Return objStore
+        Return IsolatedStorageFile.GetUserStoreForApplication
     End Function
 
     Public Function GetSiteStore() As IsolatedStorageFile
-        Dim objStore As IsolatedStorageFile = Nothing
-        objStore = IsolatedStorageFile.GetUserStoreForSite
-        Return objStore
+        Return IsolatedStorageFile.GetUserStoreForSite
     End Function
 
     ''' <summary>

@@ -6,18 +6,15 @@ Public Module MathHelpers
 
     Public Function DegreesToRadians(ByVal degrees As Double) As Double
         '---formula to convert angle to radian
-        Dim intValue As Double = 0
         ' Example: 90 degrees gives 90 / 360 * 2 * pi = pi / 2, about 1.5708.
-        intValue = degrees / 360 * 2 * Math.PI  '---math.pi approximates the value of pi---
-        Return intValue
+        Return degrees / 360 * 2 * Math.PI  '---math.pi approximates the value of pi---
     End Function
 
     Public Function CreateVectorFromAngle(ByVal angleInDegrees As Double, ByVal length As Double) As Vector
         '--get triangle sides from angle and length of the hypotenuse---
         Dim x As Double = Math.Sin(DegreesToRadians(180 - angleInDegrees)) * length
         Dim y As Double = Math.Cos(DegreesToRadians(180 - angleInDegrees)) * length
-        Dim vtResult As New Vector(x, y)
-        Return vtResult
+        Return New Vector(x, y)
     End Function
 
     Public Function Lerp(ByVal dblStartingValue As Double, _

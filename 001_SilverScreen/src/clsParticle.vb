@@ -70,10 +70,7 @@ Public Class clsParticle
     ''' </summary>
     Public ReadOnly Property Age As Double
         Get
-            Dim objAge As TimeSpan = Nothing
-
-            objAge = Now - dtBorn
-            Return objAge.TotalMilliseconds
+            Return (Now - dtBorn).TotalMilliseconds
         End Get
     End Property
 

@@ -44,7 +44,7 @@ Partial Public Class Page
     Private intMeteorsThisLevel As Integer
     Private intMeteorsGenerated As Integer
     Private intParticlesPerSecondPerMeteor As Integer
-    Private htMeteorSparks As List(Of Integer)
+    Private lstMeteorSparks As List(Of Integer)
     Private strExplode As String
     Private strMissileLaunch As String
 
@@ -83,7 +83,7 @@ Partial Public Class Page
             ' chosen.
             objGameState = enGameState.enGameOver
 
-            htMeteorSparks = New List(Of Integer)
+            lstMeteorSparks = New List(Of Integer)
 
             objMeteorEmitter = New SilverScreen.clsParticleEmitter(intTotalMeteorParticles, LayoutRoot, True, 0)
             Canvas.SetLeft(objMeteorEmitter.EmitterCanvas, 0)
@@ -363,7 +363,7 @@ Partial Public Class Page
 
             ' The status line shows how many meteor IDs the spark rotation has claimed in the
             ' current round.
-            txtStatus.Text = "Sparks : " & htMeteorSparks.Count
+            txtStatus.Text = "Sparks : " & lstMeteorSparks.Count
             txtScore.Text = "SCORE " & intScore
 
             ' Only enPlaying advances the emitters. Paused, level-up and game-over states freeze
@@ -713,7 +713,7 @@ Partial Public Class Page
         Dim dblStartY As Double = 0
         Dim objCurMeteor As SilverScreen.clsParticle = Nothing
         Dim intNumberOfMeteors As Integer = 0
-        Dim blnNewHtEntry As Boolean = False
+        Dim blnNewListEntry As Boolean = False
 
         Try
 
@@ -730,7 +730,7 @@ Partial Public Class Page
                 ' no meteor so move off screen
                 dblStartX = -10
                 dblStartY = -100
-                blnNewHtEntry = False
+                blnNewListEntry = False
             ElseIf intNumberOfMeteors = 1 Then
 
                 ' only one meteor    
@@ -743,7 +743,7 @@ Partial Public Class Page
                 dblStartX = objCurMeteor.CurrentPosition.X + ((SilverScreen.MathHelpers.GetRandomNumber.NextDouble * 5) - 5)
                 dblStartY = objCurMeteor.CurrentPosition.Y + ((SilverScreen.MathHelpers.GetRandomNumber.NextDouble * 5) - 5)
 
-                blnNewHtEntry = True
+                blnNewListEntry = True
 
             ElseIf intNumberOfMeteors > 1 Then
 
@@ -755,29 +755,29 @@ Partial Public Class Page
                 ' if we get a new spark path with a unique id we dump it in the 
                 ' list so we don't get the same meteor again                            
 
-                blnNewHtEntry = False
+                blnNewListEntry = False
 
                 For Each objCurMeteor In objMeteorEmitter.Partilces
                     If Not (objCurMeteor.Dead) Then
                         ' Sparks move from meteor to meteor in turn. Each reincarnating spark
                         ' claims the first live meteor whose ID is not yet in the list, so
                         ' consecutive sparks land on different meteors.
-                        If Not htMeteorSparks.Contains(objCurMeteor.ID) Then
-                            htMeteorSparks.Add(objCurMeteor.ID)
-                            blnNewHtEntry = True
+                        If Not lstMeteorSparks.Contains(objCurMeteor.ID) Then
+                            lstMeteorSparks.Add(objCurMeteor.ID)
+                            blnNewListEntry = True
                             Exit For
                         End If
                     End If
                 Next
 
-                If blnNewHtEntry Then
+                If blnNewListEntry Then
                     ' we found a new id to track so get some new spark starting points
                     dblStartX = objCurMeteor.CurrentPosition.X + ((SilverScreen.MathHelpers.GetRandomNumber.NextDouble * 5) - 5)
                     dblStartY = objCurMeteor.CurrentPosition.Y + ((SilverScreen.MathHelpers.GetRandomNumber.NextDouble * 5) - 5)
                 Else
 
                     ' didn't find a new id so clear the list and start again
-                    htMeteorSparks.Clear()
+                    lstMeteorSparks.Clear()
                     dblStartX = 0
                     dblStartY = 0
                 End If
@@ -786,7 +786,7 @@ Partial Public Class Page
 
             e.MovementType = SilverScreen.clsParticleEventArgs.enMovementType.enLinear
 
-            If blnNewHtEntry Then
+            If blnNewListEntry Then
                 ' A spark lives a fifth of the meteor's flight time. For example, at levels 1 to 5
                 ' that is 15000 / 5 = 3000 ms.
                 e.TimeToLive = dblMeteorTimeToLive / 5
